@@ -2,6 +2,7 @@
 
 Public Class FormTests
 
+    Private Const Hidden As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
     Private ReadOnly form As Form1
 
     Public Sub New()
@@ -11,17 +12,15 @@ Public Class FormTests
 
     ' Raises the PictureBox's MouseDown as a click would, so Form1's Handles clause is used.
     Private Sub Click(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-            .Invoke(form.PictureBox1, New Object() {New MouseEventArgs(button, 1, x, y, 0)})
+        GetType(Control).GetMethod("OnMouseDown", Hidden).Invoke(form.PictureBox1, New Object() {New MouseEventArgs(button, 1, x, y, 0)})
     End Sub
 
     <Fact>
     Public Sub StartOpensForm1()
         Dim app As Global.TestDelaunay.My.MyApplication = Global.TestDelaunay.My.MyProject.Application
         Dim framework As Type = GetType(ApplicationServices.WindowsFormsApplicationBase)
-        Dim hidden As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        framework.GetMethod("OnCreateMainForm", hidden).Invoke(app, Nothing)
-        Dim main As Form1 = Assert.IsType(Of Form1)(framework.GetProperty("MainForm", hidden).GetValue(app))
+        framework.GetMethod("OnCreateMainForm", Hidden).Invoke(app, Nothing)
+        Dim main As Form1 = Assert.IsType(Of Form1)(framework.GetProperty("MainForm", Hidden).GetValue(app))
         Assert.Equal("Test Delaunay", main.Text)
         Assert.Equal("Click to create a point", main.lblStatusBar.Text)
     End Sub
