@@ -285,12 +285,12 @@ Module Delaunay
     End Sub
 
     ''' <summary>
-    ''' Parameters are Integer, so Single coordinates are rounded first. The centre is where two
+    ''' The centre is where two
     ''' perpendicular side bisectors meet. A horizontal side has a vertical bisector, so the
     ''' branches use the other side's. Example: (0,0), (4,0), (0,4) take the y2 = y1 branch with M2
     ''' = 1, giving centre (2,2) and R = 8. Three points on one horizontal line return False.
     ''' </summary>
-    Private Function InCircle(ByRef xp As Integer, ByRef yp As Integer, ByRef x1 As Integer, ByRef y1 As Integer, ByRef x2 As Integer, ByRef y2 As Integer, ByRef x3 As Integer, ByRef y3 As Integer) As Boolean
+    Private Function InCircle(ByVal xp As Single, ByVal yp As Single, ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single, ByVal x3 As Single, ByVal y3 As Single) As Boolean
         ' Return T if the point (xp,yp) lies inside the circumcircle
         ' made up by points (x1,y1) (x2,y2) (x3,y3)
         Dim M1 As Single
@@ -348,10 +348,9 @@ Module Delaunay
 
     ''' <summary>
     ''' Result is the z component of (x2-x1, y2-y1) x (xp-x1, yp-y1), and a positive value maps to
-    ''' -1. Example: line (0,0) to (10,0) with point (5,5) gives 50, so -1. Integer parameters round
-    ''' Single arguments.
+    ''' -1. Example: line (0,0) to (10,0) with point (5,5) gives 50, so -1.
     ''' </summary>
-    Private Function WhichSide(ByRef xp As Integer, ByRef yp As Integer, ByRef x1 As Integer, ByRef y1 As Integer, ByRef x2 As Integer, ByRef y2 As Integer) As Short
+    Private Function WhichSide(ByVal xp As Single, ByVal yp As Single, ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single) As Short
         ' Determines whether point lies left, right or on line formed by x1, x2
 
         Dim Result As Double = (yp - y1) * (x2 - x1) - (y2 - y1) * (xp - x1)

@@ -97,8 +97,13 @@ Public Class Form1
             Next
         End If
 
+        objPen.Dispose()
+        objGraphics.Dispose()
+
         ' Copy drawing to PictureBox
+        Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = objBitmap
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -116,7 +121,9 @@ Public Class Form1
         ' Clear PictureBox
         PictureBox1.Refresh()
         ' Show cleared drawing
+        Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = objBitmap
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
         ' Update Status bar
         lblStatusBar.Text = "Screen cleared"

@@ -27,6 +27,15 @@ Public Class DelaunayTests
             Assert.Contains(4, {Triangle(cnt).vv0, Triangle(cnt).vv1, Triangle(cnt).vv2})
         Next
         Assert.Equal({"0-1", "0-3", "0-4", "1-2", "1-4", "2-3", "2-4", "3-4"}, UndirectedEdges())
+        ' C lies just outside the circle through A, B and D, so BD is the diagonal; rounded to whole
+        ' numbers, C would fall inside and AC would be taken.
+        EmptyVertexList()
+        AddVertex(0, 0)
+        AddVertex(10, 0)
+        AddVertex(12.5F, 5.5F)
+        AddVertex(0, 11)
+        CalculateTriangles()
+        Assert.Equal({"0-1", "0-3", "1-2", "1-3", "2-3"}, UndirectedEdges())
     End Sub
 
     <Fact>
@@ -53,6 +62,13 @@ Public Class DelaunayTests
         CalculateTriangles()
         Assert.Equal(30.0F, FindZValue(20, 30))
         Assert.Equal(0.0F, FindZValue(90, 90))
+        ' (0,0) lies left of the side from (0,10) to (0.4,0), so outside.
+        EmptyVertexList()
+        AddVertex(0.4F, 0, 10)
+        AddVertex(10, 0, 10)
+        AddVertex(0, 10, 10)
+        CalculateTriangles()
+        Assert.Equal(0.0F, FindZValue(0, 0))
     End Sub
 
     <Fact>
