@@ -35,6 +35,7 @@ Public Class DelaunayTests
         AddVertex(12.5F, 5.5F)
         AddVertex(0, 11)
         CalculateTriangles()
+        Assert.Equal(12.5F, Vertex(2).x)
         Assert.Equal({"0-1", "0-3", "1-2", "1-3", "2-3"}, UndirectedEdges())
     End Sub
 
