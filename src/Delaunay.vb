@@ -111,9 +111,9 @@ Module Delaunay
 
         ' Determine center of dataset
         Dim x_mid As Single = (xMax + XMin) / 2.0F
+        Dim y_mid As Single = (ymax + ymin) / 2.0F
         ' Example: points spanning x 150..250 and y 75..125 give centre (200,100) and DimMax 100,
         ' so the super vertices are (0,0), (200,300) and (400,0).
-        Dim y_mid As Single = (ymax + ymin) / 2.0F
 
         ' This is a hack. When the super triangle is created
         ' at approximately the same size as the created triangles, it gets
@@ -285,10 +285,10 @@ Module Delaunay
     End Sub
 
     ''' <summary>
-    ''' The centre is where two
-    ''' perpendicular side bisectors meet. A horizontal side has a vertical bisector, so the
-    ''' branches use the other side's. Example: (0,0), (4,0), (0,4) take the y2 = y1 branch with M2
-    ''' = 1, giving centre (2,2) and R = 8. Three points on one horizontal line return False.
+    ''' The centre is where two perpendicular side bisectors meet. A horizontal side has a vertical
+    ''' bisector, so the branches use the other side's. Example: (0,0), (4,0), (0,4) take the
+    ''' y2 = y1 branch with M2 = 1, giving centre (2,2) and R = 8. Three points on one horizontal
+    ''' line return False.
     ''' </summary>
     Private Function InCircle(ByVal xp As Single, ByVal yp As Single, ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single, ByVal x3 As Single, ByVal y3 As Single) As Boolean
         ' Return T if the point (xp,yp) lies inside the circumcircle
